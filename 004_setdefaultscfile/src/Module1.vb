@@ -16,7 +16,8 @@ Module Module1
             sw.WriteLine(DefaultSoundCard)
             sw.Close()
         Catch ex As Exception
-
+            Console.Error.WriteLine(ex.Message)
+            Environment.ExitCode = 1
         End Try
 
     End Sub
@@ -47,6 +48,7 @@ Module Module1
             Try
                 regKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Multimedia\Sound Mapper", True)
                 regPlayBack = regKey.GetValue("PlayBack")
+                regKey.Close()
                 ' If the key or the PlayBack value is absent, a null reference throws here or
                 ' above, and the Catch turns it into an empty string.
                 strVal = regPlayBack.ToString()

@@ -9,6 +9,15 @@ Public Class SetDefaultSoundCardTests
         Assert.Equal({saved}, File.ReadAllLines(Path.Combine(folder, "orgdefaultsound.txt")))
     End Sub
 
+    <Fact>
+    Public Sub MainFailsWhenTheFileCannotBeWritten()
+        Dim folder As String = NewFolder()
+        Directory.CreateDirectory(Path.Combine(folder, "orgdefaultsound.txt"))
+        Dim program As Process = Start("setdefaultscfile.exe", folder, NewHome(True))
+        Finish(program)
+        Assert.NotEqual(0, program.ExitCode)
+    End Sub
+
     ' MgrSoundCard works on this test run's own registry; what PlayBack held before is put back.
     <Fact>
     Public Sub MgrSoundCardSetsPlayBackByNameAndFromTheSavedFile()
