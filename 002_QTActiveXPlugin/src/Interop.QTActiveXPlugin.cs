@@ -24,16 +24,13 @@ namespace QTActiveXPlugin {
         {
             IConnectionPoint tmpConnectionPoint = null;
             Guid
-            CLSID_DQuickTimeBehaviorEvents =
-                new Guid(new byte[] {
-                    66, 117, 200, 77, 242, 101, 140, 77, 188, 80, 23, 101,
-                    207, 182, 25, 203
-                });
+            IID_DQuickTimeBehaviorEvents =
+                typeof(DQuickTimeBehaviorEvents).GUID;
             // Throws a COMException if the container exposes no connection point for this GUID, so
             // Init fails before the helper list exists.
             m_ConnectionPointContainer.FindConnectionPoint(ref
-            CLSID_DQuickTimeBehaviorEvents, out tmpConnectionPoint);
-            m_ConnectionPoint = ((IConnectionPoint)(tmpConnectionPoint));
+            IID_DQuickTimeBehaviorEvents, out tmpConnectionPoint);
+            m_ConnectionPoint = tmpConnectionPoint;
             // The list is created only here, so it stays null until Init runs.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
@@ -76,15 +73,12 @@ namespace QTActiveXPlugin {
         {
             IConnectionPoint tmpConnectionPoint = null;
             Guid
-            CLSID_DQTActiveXPluginEvents =
-                new Guid(new byte[] {
-                    212, 37, 191, 2, 23, 140, 35, 75, 188, 128, 211, 72, 138,
-                    189, 220, 107
-                });
+            IID_DQTActiveXPluginEvents =
+                typeof(DQTActiveXPluginEvents).GUID;
             // Throws a COMException if the container exposes no connection point for this GUID.
             m_ConnectionPointContainer.FindConnectionPoint(ref
-            CLSID_DQTActiveXPluginEvents, out tmpConnectionPoint);
-            m_ConnectionPoint = ((IConnectionPoint)(tmpConnectionPoint));
+            IID_DQTActiveXPluginEvents, out tmpConnectionPoint);
+            m_ConnectionPoint = tmpConnectionPoint;
             // The list is created only here, so it stays null until Init runs.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
