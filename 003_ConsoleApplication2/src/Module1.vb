@@ -32,13 +32,11 @@ Module Module1
         ' Two arguments are a folder and a file name joined with a backslash; one is a full path;
         ' any other count keeps the default path.
         If sArgs.Length = 2 Then
-            sfile = ""
             sfile = sArgs(0) + "\" + sArgs(1)
         End If
 
 
         If sArgs.Length = 1 Then
-            sfile = ""
             sfile = sArgs(0)
         End If
 
@@ -46,7 +44,6 @@ Module Module1
         If sArgs.Length = 0 Then
 
             Console.WriteLine("nothing")
-        Else
         End If
 
         ituned = New iTunesAppClass
@@ -88,7 +85,7 @@ Module Module1
 
     End Sub
 
-    Private Sub fsw_created(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles fsw.Changed
+    Private Sub fsw_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles fsw.Changed
 
         Console.WriteLine(e.ChangeType.ToString())
 
@@ -113,7 +110,7 @@ Module Module1
         processes = process.GetProcesses()
         Try
             For Each proc In processes
-                If (proc.ProcessName.ToString = "iTunes") Then
+                If (proc.ProcessName = "iTunes") Then
 
                     proc.Kill()
                     proc.WaitForExit()
@@ -140,7 +137,7 @@ Module Module1
             Try
                 For Each proc In processes
 
-                    If (proc.ProcessName.ToString = "iTunes") Then
+                    If (proc.ProcessName = "iTunes") Then
 
                         Exit Sub
 
