@@ -1,18 +1,18 @@
 Module Module1
 
     Sub Main() ' main procedure - this procusure does everything
-        Dim itm As New MgrSoundCard
+        Dim SoundCardMgr As New MgrSoundCard
         ' The playback device is written before the program starts, so the new default is already
         ' in the registry when it opens.
-        itm.SelectSoundCardF("WelmeVio VSDJ")
+        SoundCardMgr.SelectSoundCardF("WelmeVio VSDJ")
         System.Diagnostics.Process.Start("WelmeViov.exe")
     End Sub
 
     Public Class MgrSoundCard
-        Dim csc As String
+        Dim CurSoundCard As String
 
         Private Sub ReadSoundCard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-            csc = ReadSoundCardF()
+            CurSoundCard = ReadSoundCardF()
         End Sub
         Function ReadSoundCardF() As String
             Dim key As Microsoft.Win32.RegistryKey
@@ -26,9 +26,9 @@ Module Module1
             Try
                 key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey( _
                     "Software\Microsoft\Multimedia\Sound Mapper", True)
-                Dim os1 As Object
-                os1 = key.GetValue("PlayBack")
-                Return ((os1.ToString))
+                Dim regPlayBack As Object
+                regPlayBack = key.GetValue("PlayBack")
+                Return ((regPlayBack.ToString))
             Catch ex As Exception
                 Return ("")
             End Try
@@ -60,8 +60,8 @@ Module Module1
             Try
                 key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey( _
                     "Software\Microsoft\Multimedia\Sound Mapper", True)
-                Dim os1 As Object
-                os1 = key.GetValue("PlayBack")
+                Dim regPlayBack As Object
+                regPlayBack = key.GetValue("PlayBack")
                 key.SetValue("PlayBack", strSoundcard)
                 ' Flush commits the new value before the key is closed.
                 key.Flush()
@@ -84,8 +84,8 @@ Module Module1
             Try
                 key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey( _
                     "Software\Microsoft\Multimedia\Sound Mapper", True)
-                Dim os1 As Object
-                os1 = key.GetValue("PlayBack")
+                Dim regPlayBack As Object
+                regPlayBack = key.GetValue("PlayBack")
                 key.SetValue("PlayBack", strSoundcard)
                 key.Flush()
                 key.Close()
