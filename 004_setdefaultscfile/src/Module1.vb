@@ -7,7 +7,6 @@ Module Module1
         Try
             Dim SoundCardMgr As New MgrSoundCard
             Dim DefaultSoundCard As String
-            DefaultSoundCard = ""
 
             DefaultSoundCard = SoundCardMgr.ReadSoundCardF
             ' The file lands in the current working directory, so selectorgDefaultSound must run
